@@ -447,6 +447,8 @@ Partial Public Class mFrmMT0554
                 ' Logging is off for the auto run and is turned back on after it, before the form
                 ' closes.
                 gobjCommDB.mbln起動終了No_Log = False
+                .txt店舗From.Text = CStr(mintTENPO_S)
+                .txt店舗To.Text = CStr(mintTENPO_E)
                 ' The date is settled before the run so the auto run reads the adjusted field.
                 Call subAutoRun_Date_check()
 

@@ -341,6 +341,7 @@ Partial Public Class mFrmMT0554
             strビジネスロジック領域 = Replace(strビジネスロジック領域, "/", "")
             mintdate = CInt(strビジネスロジック領域)
         End With
+
         ' -- 消費税取得
         Call SubTax_Ritu_Get(mintdate)
         ' -- 格下格上データー取得処理
@@ -369,8 +370,8 @@ Partial Public Class mFrmMT0554
     End Sub
 
     ''' <summary>
-    ''' Unattended variant. It does not look up the tax rate and shows no dialogs, and every
-    ''' outcome, including failures, goes only to the log.
+    ''' Unattended variant. It shows no dialogs, and every outcome, including failures, goes only
+    ''' to the log.
     ''' </summary>
     Private Sub subAutorun_実行処理()
         '--------------------------------------
@@ -388,7 +389,8 @@ Partial Public Class mFrmMT0554
             strビジネスロジック領域 = Replace(strビジネスロジック領域, "/", "")
             mintdate = CInt(strビジネスロジック領域)
         End With
-
+        ' -- 消費税取得
+        Call SubTax_Ritu_Get(mintdate)
         ' -- 格下格上データー取得処理
         Call Fnc適用データ取得処理()
         ' -- 自動実行完了メッセージ：件数
