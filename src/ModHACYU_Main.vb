@@ -161,8 +161,10 @@ Public Module ModHACYU_Main
     Public gcolBＣＳＶ As Color = Color.Wheat
     Public gcolFＣＳＶ As Color = Color.Black
 
+    ' ShowDialog rather than Application.Run: F1 closes this form from inside the range screen's
+    ' modal loop, after which Mono's Application.Run would never return.
     Public Sub Main()
-        Application.Run(New mFrmMT0554)
+        Call New mFrmMT0554().ShowDialog()
     End Sub
 
 End Module

@@ -121,7 +121,7 @@ Partial Public Class mFrmMT0554
                 End With
 
                 objStreamReader.Close()
-                Me.Close()
+                End
                 Exit Sub
             End Try
 

@@ -90,8 +90,8 @@ Namespace Frmプリント範囲
         Public glngIni担当者 As Long
         Public gdtbTenpo As DataTable
 
-        Public WithEvents CntHP As New cntHaedPanel86.cntHeadPanel86 With {.Location = New Point(0, 0)}
-        Public WithEvents CntFP As New cntFkeyPanel86.cntFkeyPanel86 With {.Location = New Point(0, 480)}
+        Public WithEvents CntHP As New cntHaedPanel86.cntHeadPanel86 With {.Name = "CntHP", .Location = New Point(0, 0)}
+        Public WithEvents CntFP As New cntFkeyPanel86.cntFkeyPanel86 With {.Name = "CntFP", .Location = New Point(0, 480)}
 
         Public lbl店舗, lbl店舗から, lbl店舗NmFrom, lbl店舗NmTo As Label
         Public txt店舗From, txt店舗To, txt日付From, txt日付To, txt年月From, txt年月To, txtレポートFrom As NnsTextBox.NnsTextBox
