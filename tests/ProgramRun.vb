@@ -101,6 +101,10 @@ Public Module ProgramRun
         For Each s In steps
             mSteps.Enqueue(s)
         Next
+        StartTimer()
+    End Sub
+
+    Private Sub StartTimer()
         Dim tmr As New Timer With {.Interval = 150}
         AddHandler tmr.Tick, AddressOf Tick
         tmr.Start()
@@ -114,6 +118,9 @@ Public Module ProgramRun
             Say("MSG", top.GetType().GetProperty("UIAMessage", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(top))
             top.DialogResult = If(mAnswers.Count > 0, mAnswers.Dequeue(), DialogResult.OK)
         ElseIf mSteps.Count > 0 AndAlso mSteps.Peek().Ready(top) Then
+            ' Mono does not fire a timer again while its Tick runs: a fresh one serves what this step opens.
+            CType(sender, Timer).Stop()
+            StartTimer()
             mSteps.Dequeue().Act(top)
         End If
     End Sub
