@@ -120,6 +120,24 @@ Namespace System.Data.OracleClient
             Return Exec(cnn, trn, "INSERT INTO " & strTable & " (" & String.Join(", ", dic.Keys) & ") VALUES (:" & String.Join(", :", dic.Keys) & ")", prm.ToArray())
         End Function
 
+        ''' <summary>
+        ''' Writes the rows of a slip, each with the program id, terminal and monitor number; True on success.
+        ''' </summary>
+        Friend Function InsertSlip(cnn As OracleConnection, trn As OracleTransaction, strTable As String, strPGMID As String, intTNMTNO As Integer,
+                                   intMoniterSEQ As Integer, rows As IEnumerable(Of Dictionary(Of String, Object))) As Boolean
+            Try
+                For Each dic In rows
+                    dic("PGMID") = strPGMID
+                    dic("TNMTNO") = intTNMTNO
+                    dic("MONITERSEQ") = intMoniterSEQ
+                    Insert(cnn, trn, strTable, dic)
+                Next
+                Return True
+            Catch ex As Exception
+                Return False
+            End Try
+        End Function
+
     End Module
 
 End Namespace

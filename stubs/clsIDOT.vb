@@ -96,19 +96,8 @@ Namespace clsIDOT
         ''' when mblnMoniter.
         ''' </summary>
         Public Function FncIdotz_KAKUDOUP_Insert_Syori() As Boolean
-            Try
-                For i As Integer = 1 To mintM_udt_Max
-                    If mudtM(i).intGYO = 0 Then Continue For
-                    Dim dic = FieldValues(mudtKey, mudtM(i))
-                    dic("PGMID") = mstrPGMID
-                    dic("TNMTNO") = mintTNMTNO
-                    dic("MONITERSEQ") = If(mblnMoniter, mintMoniterSEQ, 0)
-                    Insert(mcnnMate, mtrnOracle, "IDOTZ", dic)
-                Next
-                Return True
-            Catch ex As Exception
-                Return False
-            End Try
+            Return InsertSlip(mcnnMate, mtrnOracle, "IDOTZ", mstrPGMID, mintTNMTNO, If(mblnMoniter, mintMoniterSEQ, 0),
+                              From i In Enumerable.Range(1, mintM_udt_Max) Where mudtM(i).intGYO <> 0 Select FieldValues(mudtKey, mudtM(i)))
         End Function
     End Class
 

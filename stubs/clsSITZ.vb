@@ -160,22 +160,9 @@ Namespace clsSITZ
         ''' mintMoniterSEQ when mblnMoniter.
         ''' </summary>
         Public Function FncKAKUDOUP_Insert_Syori() As Boolean
-            Try
-                Dim rows As New List(Of Dictionary(Of String, Object))
-                For i As Integer = 1 To mintM_udt_Max
-                    If mudtM(i).intGYO <> 0 Then rows.Add(FieldValues(mudtKey, mudtM(i)))
-                Next
-                rows.Add(FieldValues(mudtKey, mudtT))
-                For Each dic In rows
-                    dic("PGMID") = mstrPGMID
-                    dic("TNMTNO") = mintTNMTNO
-                    dic("MONITERSEQ") = If(mblnMoniter, mintMoniterSEQ, 0)
-                    Insert(mcnnMate, mtrnOracle, "SIRTZ", dic)
-                Next
-                Return True
-            Catch ex As Exception
-                Return False
-            End Try
+            Return InsertSlip(mcnnMate, mtrnOracle, "SIRTZ", mstrPGMID, mintTNMTNO, If(mblnMoniter, mintMoniterSEQ, 0),
+                              (From i In Enumerable.Range(1, mintM_udt_Max) Where mudtM(i).intGYO <> 0 Select FieldValues(mudtKey, mudtM(i))).
+                              Concat({FieldValues(mudtKey, mudtT)}))
         End Function
     End Class
 
