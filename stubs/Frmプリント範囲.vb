@@ -215,6 +215,18 @@ Namespace Frmプリント範囲
             End If
         End Sub
 
+        ''' <summary>
+        ''' The fields are not checked while the screen closes.
+        ''' </summary>
+        Protected Overrides Sub WndProc(ByRef m As Message)
+            If m.Msg = &H10 Then                                            'WM_CLOSE
+                For Each ctl As Control In Controls
+                    ctl.CausesValidation = False
+                Next
+            End If
+            MyBase.WndProc(m)
+        End Sub
+
         Protected Overrides Sub OnShown(e As EventArgs)
             MyBase.OnShown(e)
             RaiseEvent Frmプリント範囲_ShownGo()
