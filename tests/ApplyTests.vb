@@ -53,19 +53,18 @@ Public Class ApplyTests
     End Sub
 
     Public Shared Sub AsCaller()
-        Dim frm As New mFrmMT0554 With {.PblnAutoRun = True, .PintRunDate = CInt(Format(Now.AddDays(1), "yyyyMMdd")), .PintTenpo_S = 101, .PintTenpo_E = 101}
+        Dim frm As New mFrmMT0554 With {.PblnAutoRun = True, .PintRunDate = CInt(Format(Now.AddDays(1), "yyyyMMdd")), .PintTenpo_S = 102, .PintTenpo_E = 102}
         frm.ShowDialog()
     End Sub
 
     <Fact>
     Public Sub CallerRunsOneStoreOnItsDateWithTax()
         SeedBase()
-        Seed("SYOHN", SYOHN_COLUMNS, "1,101,4901,1000,1000,700,700,11,A-1,0,1,5", "1,102,4901,1000,1000,700,700,11,A-1,0,1,5")
-        Seed("KAKUDOUP", KAKUDOUP_COLUMNS, $"1,{TOMORROW},0,101,1,1,1,4901,1000,800,1000,800,700,555,700,555,",
-             $"1,{TOMORROW},0,102,1,2,1,4901,1000,800,1000,800,700,555,700,555,")
+        Seed("SYOHN", SYOHN_COLUMNS, {101, 102, 201}.Select(Function(t) $"1,{t},4901,1000,1000,700,700,11,A-1,0,1,5").ToArray())
+        Seed("KAKUDOUP", KAKUDOUP_COLUMNS, {101, 102, 201}.Select(Function(t) $"1,{TOMORROW},0,{t},{t},1,1,4901,1000,800,1000,800,700,555,700,555,").ToArray())
         Dim r = Run("ApplyTests.AsCaller")
         Assert.Empty(r.Values("MSG"))
-        Assert.Equal("101/4901:800/555 102/4901:1000/700", Prices())
+        Assert.Equal("101/4901:1000/700 102/4901:800/555 201/4901:1000/700", Prices())
         ' 伝票計 725 の消費税 10%（SYSTM.HASU 1: 四捨五入）
         Assert.Equal(73D, Value("SELECT TAXKIN FROM SIRTZ WHERE GYO = 999"))
         Assert.Matches($"^\S+ \S+,MT0554,格下格上適用は正常終了しました。 ,適用日付 : {TOMORROW} ,データー数 : 1\r\n$", r.Log())
