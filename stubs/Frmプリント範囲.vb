@@ -189,7 +189,7 @@ Namespace Frmプリント範囲
             If TypeOf ctl Is NnsTextBox.NnsTextBox Then
                 Dim txt = CType(ctl, NnsTextBox.NnsTextBox)
                 txt.Width = intWidth
-                txt.Location = New Point(udt.mintPosX + If(blnTo, intWidth + 60, 0), udt.mintPosY)
+                txt.Location = New Point(udt.mintPosX + If(blnTo, intWidth + 180, 0), udt.mintPosY)
                 txt.NnsMaxByte = udt.mintNnsMaxByte
                 txt.MaxLength = udt.mintNnsMaxByte
                 If txt Is txt日付From Then
@@ -208,7 +208,7 @@ Namespace Frmプリント範囲
                     lbl.Location = New Point(cbo.Right + 4, txt.Top + 4)
                 End If
             ElseIf blnTo Then
-                ctl.Location = New Point(udt.mintPosX + intWidth + 30, udt.mintPosY + 4)
+                ctl.Location = New Point(udt.mintPosX + intWidth + 155, udt.mintPosY + 4)
             Else
                 ctl.Text = Trim(udt.mstrName)
                 ctl.Location = New Point(udt.mintPosX - 140, udt.mintPosY + 4)
