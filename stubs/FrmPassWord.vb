@@ -30,7 +30,7 @@ Namespace FrmPassWord
         End Sub
 
         Protected Overrides Sub OnFormClosing(e As FormClosingEventArgs)
-            mintPassWord = If(Integer.TryParse(txtPassWord.Text, mintPassWord), mintPassWord, 0)
+            Integer.TryParse(txtPassWord.Text, mintPassWord)
             MyBase.OnFormClosing(e)
         End Sub
 
