@@ -291,7 +291,7 @@ Partial Public Class mFrmMT0554
 
                         Case 2  '非課税・税込
 
-                            .mudtT.decHZEI_TAISYO_D = .mudtT.decUZEI_TAISYO_D + gobjSITZ.mudtM(intGyo).decDKEIN    '非課税・税込（売上・対象額）
+                            .mudtT.decHZEI_TAISYO_D = .mudtT.decHZEI_TAISYO_D + gobjSITZ.mudtM(intGyo).decDKEIN    '非課税・税込（売上・対象額）
 
                     End Select
 

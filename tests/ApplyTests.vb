@@ -118,6 +118,17 @@ Public Class ApplyTests
         Assert.Equal("101/11:100 101/11:1 101/12:1 102/11:1", String.Join(" ", Rows("SELECT TENPO || '/' || SIIRE || ':' || COUNT(*) FROM SIRTZ WHERE GYO <> 999 GROUP BY TENPO, SIIRE, DENP ORDER BY TENPO, SIIRE, DENP").Rows.Cast(Of DataRow).Select(Function(x) x(0))))
     End Sub
 
+    <Fact>
+    Public Sub PurchaseSlipTotalsEachTaxClass()
+        SeedBase()
+        Seed("SYOHN", "KAISYA,TENPO,CD,UKIN,UKINS,DKIN,DKINS,SIIRE,SIRTAX,ZKOSU", "1,101,4901,1000,1000,700,700,11,0,1",
+             "1,101,4902,1000,1000,700,700,11,2,1", "1,101,4903,1000,1000,700,700,11,2,1")
+        Seed("KAKUDOUP", KAKUDOUP_COLUMNS, {4901, 4902, 4903}.Select(Function(j) $"1,{TODAY},0,101,{j},1,1,{j},1000,1000,1000,1000,700,600,700,600,").ToArray())
+        Run("ApplyTests.F12ThenF1")
+        ' 課税 0 と 非課税・税込 2 の対象額は伝票計に合う
+        Assert.Equal("300/100/0/200", Rows("SELECT TDKEIN || '/' || SZEI_TAISYO_D || '/' || UZEI_TAISYO_D || '/' || HZEI_TAISYO_D FROM SIRTZ WHERE GYO = 999").Rows(0)(0))
+    End Sub
+
     Public Shared Sub OtherDateF12()
         Drive({DialogResult.No}, OnRange(Sub(f)
                                              f.txt日付From.Text = Format(Now.AddDays(1), "yyyy/MM/dd")
