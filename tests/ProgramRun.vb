@@ -31,7 +31,9 @@ Public Module ProgramRun
 
     ''' <summary>Parent side: runs the child step strStep with the command-line words strArgs.</summary>
     Public Function Run(strStep As String, Optional strArgs As String = "", Optional prepare As Action(Of String) = Nothing) As Ran
-        Dim r As New Ran With {.Dir = Path.Combine(Path.GetTempPath(), "mt0554-" & Guid.NewGuid().ToString("N"))}
+        ' One run at a time (the tests run one by one): each starts from a fresh copy.
+        Dim r As New Ran With {.Dir = Path.Combine(Path.GetTempPath(), "mt0554-run")}
+        If Directory.Exists(r.Dir) Then Directory.Delete(r.Dir, True)
         Dim strBase = AppDomain.CurrentDomain.BaseDirectory
         Directory.CreateDirectory(Path.Combine(r.Dir, "INI"))
         For Each strFile In Directory.GetFiles(strBase).Concat(Directory.GetFiles(Path.Combine(strBase, "INI")))
