@@ -185,7 +185,7 @@ Namespace Frmプリント範囲
         Private Sub sub項目配置(ByVal ctl As Control, ByVal udt As udt項目Data)
             Dim blnTo As Boolean = ctl Is txt店舗To OrElse ctl Is txt年月To OrElse ctl Is txt日付To OrElse ctl Is lbl店舗から
             Dim intWidth As Integer = Math.Max(udt.mintNnsMaxByte, 2) * 10 + 8
-            ctl.Visible = udt.mintFlag = 1 AndAlso (Not blnTo OrElse udt.mintToTxtFlag = 1) AndAlso (TypeOf ctl Is NnsTextBox.NnsTextBox OrElse ctl.Text <> "" OrElse blnTo)
+            ctl.Visible = udt.mintFlag = 1 AndAlso (Not blnTo OrElse udt.mintToTxtFlag = 1)
             If TypeOf ctl Is NnsTextBox.NnsTextBox Then
                 Dim txt = CType(ctl, NnsTextBox.NnsTextBox)
                 txt.Width = intWidth
