@@ -163,9 +163,16 @@ Namespace Frmプリント範囲
             Return ""
         End Function
 
+        ''' <summary>
+        ''' True for the To part of a field: its box or its "～" caption.
+        ''' </summary>
+        Private Function fncTo(ByVal ctl As Control) As Boolean
+            Return ctl Is txt店舗To OrElse ctl Is txt年月To OrElse ctl Is txt日付To OrElse ctl Is lbl店舗から
+        End Function
+
         Private Function fnc項目番号(ByVal txt As NnsTextBox.NnsTextBox) As Integer
             Dim intKey As Integer = gudt項目Data(CInt(txt.Tag)).mintKey
-            Return If(txt Is txt店舗To OrElse txt Is txt年月To OrElse txt Is txt日付To, intKey * 2, intKey * 2 - 1)
+            Return If(fncTo(txt), intKey * 2, intKey * 2 - 1)
         End Function
 
         Protected Overrides Sub OnLoad(e As EventArgs)
@@ -183,7 +190,7 @@ Namespace Frmプリント範囲
         End Sub
 
         Private Sub sub項目配置(ByVal ctl As Control, ByVal udt As udt項目Data)
-            Dim blnTo As Boolean = ctl Is txt店舗To OrElse ctl Is txt年月To OrElse ctl Is txt日付To OrElse ctl Is lbl店舗から
+            Dim blnTo As Boolean = fncTo(ctl)
             Dim intWidth As Integer = Math.Max(udt.mintNnsMaxByte, 2) * 10 + 8
             ctl.Visible = udt.mintFlag = 1 AndAlso (Not blnTo OrElse udt.mintToTxtFlag = 1)
             If TypeOf ctl Is NnsTextBox.NnsTextBox Then

@@ -78,6 +78,18 @@ Namespace System.Data.OracleClient
         End Function
 
         ''' <summary>
+        ''' Runs the work; True when it throws nothing.
+        ''' </summary>
+        Friend Function Succeeds(ByVal work As Action) As Boolean
+            Try
+                work()
+                Return True
+            Catch ex As Exception
+                Return False
+            End Try
+        End Function
+
+        ''' <summary>
         ''' The column of a field is its name without the type prefix: mintTENPO and intTENPO are TENPO.
         ''' </summary>
         Friend Function ColumnName(ByVal strField As String) As String
@@ -125,17 +137,14 @@ Namespace System.Data.OracleClient
         ''' </summary>
         Friend Function InsertSlip(cnn As OracleConnection, trn As OracleTransaction, strTable As String, strPGMID As String, intTNMTNO As Integer,
                                    intMoniterSEQ As Integer, rows As IEnumerable(Of Dictionary(Of String, Object))) As Boolean
-            Try
-                For Each dic In rows
-                    dic("PGMID") = strPGMID
-                    dic("TNMTNO") = intTNMTNO
-                    dic("MONITERSEQ") = intMoniterSEQ
-                    Insert(cnn, trn, strTable, dic)
-                Next
-                Return True
-            Catch ex As Exception
-                Return False
-            End Try
+            Return Succeeds(Sub()
+                                For Each dic In rows
+                                    dic("PGMID") = strPGMID
+                                    dic("TNMTNO") = intTNMTNO
+                                    dic("MONITERSEQ") = intMoniterSEQ
+                                    Insert(cnn, trn, strTable, dic)
+                                Next
+                            End Sub)
         End Function
 
     End Module

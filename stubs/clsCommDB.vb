@@ -84,13 +84,10 @@ Namespace clsCommDB
         End Function
 
         Public Function pfcDBOpen() As Boolean
-            Try
-                mcnnMate.ConnectionString = Xml初期設定.Xmlオラクル
-                mcnnMate.Open()
-                Return True
-            Catch ex As Exception
-                Return False
-            End Try
+            Return Succeeds(Sub()
+                                mcnnMate.ConnectionString = Xml初期設定.Xmlオラクル
+                                mcnnMate.Open()
+                            End Sub)
         End Function
 
         Public Sub pfcGetSysdate()

@@ -27,13 +27,8 @@ Namespace clsSYOHNPR
         ''' Runs the SQL under mtrnOracle, its :NAME values taken from this object's fields.
         ''' </summary>
         Public Function FncSQL_write_Exec_No(ByVal strSQL As String) As Boolean
-            Try
-                Exec(mcnnMate, mtrnOracle, strSQL, "KAISYA", mintKAISYA, "TENPO", mintTENPO, "CD", mlngCD, "PR_MODE", mintPR_MODE,
-                     "PR_DATE", mintPR_DATE, "PR_TIME", mintPR_TIME, "PR_TNMTNO", mintPR_TNMTNO, "PR_TANTO", mlngPR_TANTO, "PR_PGMID", mstrPR_PGMID)
-                Return True
-            Catch ex As Exception
-                Return False
-            End Try
+            Return Succeeds(Sub() Exec(mcnnMate, mtrnOracle, strSQL, "KAISYA", mintKAISYA, "TENPO", mintTENPO, "CD", mlngCD, "PR_MODE", mintPR_MODE,
+                                       "PR_DATE", mintPR_DATE, "PR_TIME", mintPR_TIME, "PR_TNMTNO", mintPR_TNMTNO, "PR_TANTO", mlngPR_TANTO, "PR_PGMID", mstrPR_PGMID))
         End Function
     End Class
 

@@ -42,15 +42,19 @@ Namespace clsSyohn
 
         Private Const KEY_WHERE As String = " WHERE KAISYA = :KAISYA AND TENPO = :TENPO AND CD = :CD"
 
+        Private Function KeyValues(ParamArray more() As Object) As Object()
+            Return New Object() {"KAISYA", mintKaisya, "TENPO", mintTenpo, "CD", mlngCd}.Concat(more).ToArray()
+        End Function
+
         Public Function fncSyohn_Check() As Boolean
-            Return CLng(Scalar(mcnnMate, "SELECT COUNT(*) FROM SYOHN" & KEY_WHERE, "KAISYA", mintKaisya, "TENPO", mintTenpo, "CD", mlngCd)) > 0
+            Return CLng(Scalar(mcnnMate, "SELECT COUNT(*) FROM SYOHN" & KEY_WHERE, KeyValues())) > 0
         End Function
 
         ''' <summary>
         ''' Reads the product's prices and fields into mudtSYOHN(0) and its stock into mdecZKOSU.
         ''' </summary>
         Public Function Fnc在庫売価原価取得() As Boolean
-            Dim dtb As DataTable = Fill(mcnnMate, "SELECT * FROM SYOHN" & KEY_WHERE, "KAISYA", mintKaisya, "TENPO", mintTenpo, "CD", mlngCd)
+            Dim dtb As DataTable = Fill(mcnnMate, "SELECT * FROM SYOHN" & KEY_WHERE, KeyValues())
             If dtb.Rows.Count = 0 Then Return False
             mudtSYOHN(0) = FromRow(dtb.Rows(0), New udtSYOHN)
             mdecZKOSU = CDec(dtb.Rows(0)("ZKOSU"))
@@ -76,12 +80,7 @@ Namespace clsSyohn
         ''' Runs the SQL under mtrnOracle, its :NAME values taken from this object's fields.
         ''' </summary>
         Public Function FncSQL_write_Exec_No(ByVal strSQL As String) As Boolean
-            Try
-                Exec(mcnnMate, mtrnOracle, strSQL, "KAISYA", mintKaisya, "TENPO", mintTenpo, "TENPO_S", mintTenpo_S, "CD", mlngCd)
-                Return True
-            Catch ex As Exception
-                Return False
-            End Try
+            Return Succeeds(Sub() Exec(mcnnMate, mtrnOracle, strSQL, KeyValues("TENPO_S", mintTenpo_S)))
         End Function
 
         ''' <summary>
@@ -89,36 +88,28 @@ Namespace clsSyohn
         ''' </summary>
         Public Function Fnc格下格上適用_UpDate(ByVal decUkinS As Decimal, ByVal decUkin As Decimal, ByVal decDkinS As Decimal, ByVal decDkin As Decimal,
                                                ByVal blnUkin As Boolean, ByVal blnDkin As Boolean) As Boolean
-            Try
-                If blnUkin Then
-                    Exec(mcnnMate, mtrnOracle, "UPDATE SYOHN SET UKIN = :UKIN, UKINS = :UKINS" & KEY_WHERE,
-                         "UKIN", decUkin, "UKINS", decUkinS, "KAISYA", mintKaisya, "TENPO", mintTenpo, "CD", mlngCd)
-                End If
-                If blnDkin Then
-                    Exec(mcnnMate, mtrnOracle, "UPDATE SYOHN SET DKIN = :DKIN, DKINS = :DKINS" & KEY_WHERE,
-                         "DKIN", decDkin, "DKINS", decDkinS, "KAISYA", mintKaisya, "TENPO", mintTenpo, "CD", mlngCd)
-                End If
-                Return True
-            Catch ex As Exception
-                Return False
-            End Try
+            Return Succeeds(Sub()
+                                If blnUkin Then
+                                    Exec(mcnnMate, mtrnOracle, "UPDATE SYOHN SET UKIN = :UKIN, UKINS = :UKINS" & KEY_WHERE, KeyValues("UKIN", decUkin, "UKINS", decUkinS))
+                                End If
+                                If blnDkin Then
+                                    Exec(mcnnMate, mtrnOracle, "UPDATE SYOHN SET DKIN = :DKIN, DKINS = :DKINS" & KEY_WHERE, KeyValues("DKIN", decDkin, "DKINS", decDkinS))
+                                End If
+                            End Sub)
         End Function
 
         ''' <summary>
         ''' Records each keyed product of mudtSYOHN for sending to its store.
         ''' </summary>
         Public Function Fnc送信商品ファイル処理(ByVal intMode As Integer) As Boolean
-            Try
-                For Each udt In mudtSYOHN
-                    If udt.mlngCD <> 0 Then
-                        Exec(mcnnMate, mtrnOracle, "INSERT INTO SYOHN_SOUSIN (KAISYA, TENPO, CD, MODE) VALUES (:KAISYA, :TENPO, :CD, :MODE)",
-                             "KAISYA", udt.mintKAISYA, "TENPO", udt.mintTENPO, "CD", udt.mlngCD, "MODE", intMode)
-                    End If
-                Next
-                Return True
-            Catch ex As Exception
-                Return False
-            End Try
+            Return Succeeds(Sub()
+                                For Each udt In mudtSYOHN
+                                    If udt.mlngCD <> 0 Then
+                                        Exec(mcnnMate, mtrnOracle, "INSERT INTO SYOHN_SOUSIN (KAISYA, TENPO, CD, MODE) VALUES (:KAISYA, :TENPO, :CD, :MODE)",
+                                             "KAISYA", udt.mintKAISYA, "TENPO", udt.mintTENPO, "CD", udt.mlngCD, "MODE", intMode)
+                                    End If
+                                Next
+                            End Sub)
         End Function
     End Class
 
