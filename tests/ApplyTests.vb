@@ -25,7 +25,7 @@ Public Class ApplyTests
     End Sub
 
     Private Shared Function Prices() As String
-        Return String.Join(" ", Rows("SELECT TENPO || '/' || CD || ':' || UKIN || '/' || DKIN FROM SYOHN ORDER BY TENPO, CD").Rows.Cast(Of DataRow).Select(Function(r) r(0)))
+        Return Joined("SELECT TENPO || '/' || CD || ':' || UKIN || '/' || DKIN FROM SYOHN ORDER BY TENPO, CD")
     End Function
 
     Public Shared Sub F12ThenF1()
@@ -44,10 +44,10 @@ Public Class ApplyTests
         Assert.Equal(3L, Value("SELECT COUNT(*) FROM SYOHN_SOUSIN"))
         ' 異動: (新 − 旧) × 在庫, 格下は符号を返す
         Assert.Equal("11/101/4901:1000/700 11/102/4901:600/420 12/101/4902:400/240",
-                     String.Join(" ", Rows("SELECT KUBN || '/' || TENPO || '/' || JAN || ':' || UKEI || '/' || DKEI FROM IDOTZ ORDER BY KUBN, TENPO").Rows.Cast(Of DataRow).Select(Function(x) x(0))))
+                     Joined("SELECT KUBN || '/' || TENPO || '/' || JAN || ':' || UKEI || '/' || DKEI FROM IDOTZ ORDER BY KUBN, TENPO"))
         ' 仕入: 原価の差額の明細と伝票計（GYO 999）
         Assert.Equal("3/101/1:700 3/101/999:700 3/101/1:-240 3/101/999:-240 3/102/1:420 3/102/999:420",
-                     String.Join(" ", Rows("SELECT KUBN || '/' || TENPO || '/' || GYO || ':' || (DKEIN + TDKEIN) FROM SIRTZ ORDER BY TENPO, DENP, GYO").Rows.Cast(Of DataRow).Select(Function(x) x(0))))
+                     Joined("SELECT KUBN || '/' || TENPO || '/' || GYO || ':' || (DKEIN + TDKEIN) FROM SIRTZ ORDER BY TENPO, DENP, GYO"))
         Assert.Equal(0L, Value("SELECT COUNT(*) FROM KAKUDOUP WHERE JDATE <> :p0 OR JPGMID <> 'MT0554'", TODAY))
         Assert.Contains($"格下格上適用は正常終了しました。 ,適用日付 : {TODAY} ,データー数 : 2", r.Log())
     End Sub
@@ -99,7 +99,7 @@ Public Class ApplyTests
         ' 2: 200 番台だけ, 3: 300 番台だけ, 4: 全店（ない店へは店舗 0 から）, 1: 102 にない商品はグループ先頭 100 から
         Assert.Equal("0/4903:1000/H0 0/5003:1000/H0 100/4903:1000/H100 101/4903:900/H101 101/5001:1000/ 101/5003:900/H0 102/4903:900/H100 " &
                      "102/5003:900/H0 201/5001:900/ 201/5002:1000/ 201/5003:900/H0 301/5002:900/ 301/5003:900/H0",
-                     String.Join(" ", Rows("SELECT TENPO || '/' || CD || ':' || UKIN || '/' || HINBAN FROM SYOHN ORDER BY TENPO, CD").Rows.Cast(Of DataRow).Select(Function(x) x(0))))
+                     Joined("SELECT TENPO || '/' || CD || ':' || UKIN || '/' || HINBAN FROM SYOHN ORDER BY TENPO, CD"))
         Assert.Equal(0D, Value("SELECT SUM(ZKOSU) FROM SYOHN WHERE TENPO = 102"))
     End Sub
 
@@ -112,10 +112,10 @@ Public Class ApplyTests
              Concat({$"1,{TODAY},0,102,7001,1,1,6001,100,90,100,90,60,50,60,50,"}).ToArray())
         Run("ApplyTests.F12ThenF1")
         ' 異動は店ごと、100 行で次の伝票; 売価原価が変わらない行と在庫のない行は載らない
-        Assert.Equal("101:100 101:2 102:1", String.Join(" ", Rows("SELECT TENPO || ':' || COUNT(*) FROM IDOTZ GROUP BY TENPO, DENP ORDER BY TENPO, DENP").Rows.Cast(Of DataRow).Select(Function(x) x(0))))
+        Assert.Equal("101:100 101:2 102:1", Joined("SELECT TENPO || ':' || COUNT(*) FROM IDOTZ GROUP BY TENPO, DENP ORDER BY TENPO, DENP"))
         Assert.Equal(0L, Value("SELECT COUNT(*) FROM IDOTZ WHERE JAN IN (6301, 6302)"))
         ' 仕入（フラグ 91）は店と仕入先ごと
-        Assert.Equal("101/11:100 101/11:1 101/12:1 102/11:1", String.Join(" ", Rows("SELECT TENPO || '/' || SIIRE || ':' || COUNT(*) FROM SIRTZ WHERE GYO <> 999 GROUP BY TENPO, SIIRE, DENP ORDER BY TENPO, SIIRE, DENP").Rows.Cast(Of DataRow).Select(Function(x) x(0))))
+        Assert.Equal("101/11:100 101/11:1 101/12:1 102/11:1", Joined("SELECT TENPO || '/' || SIIRE || ':' || COUNT(*) FROM SIRTZ WHERE GYO <> 999 GROUP BY TENPO, SIIRE, DENP ORDER BY TENPO, SIIRE, DENP"))
     End Sub
 
     <Fact>

@@ -30,6 +30,11 @@ Public Module Db
         End Using
     End Sub
 
+    ''' <summary>The first column of every row, joined by spaces.</summary>
+    Public Function Joined(strSQL As String, ParamArray prm() As Object) As String
+        Return String.Join(" ", Rows(strSQL, prm).Rows.Cast(Of DataRow).Select(Function(r) r(0)))
+    End Function
+
     Public Function Value(strSQL As String, ParamArray prm() As Object) As Object
         Dim dtb = Rows(strSQL, prm)
         Return If(dtb.Rows.Count = 0, Nothing, dtb.Rows(0)(0))
