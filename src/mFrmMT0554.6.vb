@@ -358,8 +358,13 @@ Partial Public Class mFrmMT0554
 
                     drwRow = gdtbMain.Rows(intRow)
 
-                    ' Unlike the down-case pass, rows with an unchanged cost are not skipped here.
-                    ' Any KUBN 1 row with a positive SIRU_DENP is included.
+                    ' As in the down-case pass, rows whose record keeps the price are skipped; here
+                    ' the price is the selling price that these slips value.
+                    If CDec(drwRow.Item("UKIN_N")) = CDec(drwRow.Item("UKIN_NO")) Then
+                        '単価の変更がない場合出荷データを作成しない
+                        Continue For
+                    End If
+
                     If CInt(drwRow.Item("KUBN")) = 1 And CInt(drwRow.Item("SIRU_DENP")) > 0 Then
                         'ソートによりキーブレーク (SIRU_DENP,SIRU_GYO) 
                         intSRU_DENP = CInt(drwRow.Item("SIRU_DENP"))
@@ -405,6 +410,11 @@ Partial Public Class mFrmMT0554
                     End If
 
                     drwRow = gdtbMain.Rows(intRow)
+
+                    If CDec(drwRow.Item("UKIN_N")) = CDec(drwRow.Item("UKIN_NO")) Then
+                        '単価の変更がない場合出荷データを作成しない
+                        Continue For
+                    End If
 
                     If CInt(drwRow.Item("KUBN")) = 5 And CInt(drwRow.Item("SIRU_DENP")) > 0 Then
                         'ソートによりキーブレーク (SIRU_DENP,SIRU_GYO) 

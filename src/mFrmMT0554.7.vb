@@ -320,15 +320,15 @@ Partial Public Class mFrmMT0554
                     Select Case CInt(Row("SIRTAX"))
                         Case 0  '課税
 
-                            .mudtT.decSZEI_TAISYO_U = .mudtT.decSZEI_TAISYO_U + gobjSITZ.mudtM(intGyo).decDKEIN    '課税対象額（返品）
+                            .mudtT.decSZEI_TAISYO_U = .mudtT.decSZEI_TAISYO_U + gobjSITZ.mudtM(intGyo).decUKEIN    '課税対象額（返品）
 
                         Case 1  '非課税
 
-                            .mudtT.decUZEI_TAISYO_U = .mudtT.decUZEI_TAISYO_U + gobjSITZ.mudtM(intGyo).decDKEIN    '対象外額（返品）
+                            .mudtT.decUZEI_TAISYO_U = .mudtT.decUZEI_TAISYO_U + gobjSITZ.mudtM(intGyo).decUKEIN    '対象外額（返品）
 
                         Case 2  '非課税・税込
 
-                            .mudtT.decHZEI_TAISYO_U = .mudtT.decUZEI_TAISYO_U + gobjSITZ.mudtM(intGyo).decDKEIN    '非課税・税込（売上・対象額）
+                            .mudtT.decHZEI_TAISYO_U = .mudtT.decHZEI_TAISYO_U + gobjSITZ.mudtM(intGyo).decUKEIN    '非課税・税込（売上・対象額）
 
                     End Select
 

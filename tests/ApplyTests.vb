@@ -121,12 +121,26 @@ Public Class ApplyTests
     <Fact>
     Public Sub PurchaseSlipTotalsEachTaxClass()
         SeedBase()
+        Exec("UPDATE SNAME SET VALUE1 = 91 WHERE SUB = 188")
         Seed("SYOHN", "KAISYA,TENPO,CD,UKIN,UKINS,DKIN,DKINS,SIIRE,SIRTAX,ZKOSU", "1,101,4901,1000,1000,700,700,11,0,1",
              "1,101,4902,1000,1000,700,700,11,2,1", "1,101,4903,1000,1000,700,700,11,2,1")
-        Seed("KAKUDOUP", KAKUDOUP_COLUMNS, {4901, 4902, 4903}.Select(Function(j) $"1,{TODAY},0,101,{j},1,1,{j},1000,1000,1000,1000,700,600,700,600,").ToArray())
+        Seed("KAKUDOUP", KAKUDOUP_COLUMNS, {4901, 4902, 4903}.Select(Function(j) $"1,{TODAY},0,101,{j},1,1,{j},1000,900,1000,900,700,600,700,600,").ToArray())
         Run("ApplyTests.F12ThenF1")
-        ' 課税 0 と 非課税・税込 2 の対象額は伝票計に合う
-        Assert.Equal("300/100/0/200", Rows("SELECT TDKEIN || '/' || SZEI_TAISYO_D || '/' || UZEI_TAISYO_D || '/' || HZEI_TAISYO_D FROM SIRTZ WHERE GYO = 999").Rows(0)(0))
+        ' 課税 0 と 非課税・税込 2 の対象額は伝票計に合う（納品 3 は原価、返品 4 は売価の差額）
+        Assert.Equal("3:300/100/0/200 4:300/100/0/200", Joined("SELECT KUBN || ':' || (TDKEIN + TUKEIN) || '/' || (SZEI_TAISYO_D + SZEI_TAISYO_U) || '/' || " &
+                                                         "(UZEI_TAISYO_D + UZEI_TAISYO_U) || '/' || (HZEI_TAISYO_D + HZEI_TAISYO_U) FROM SIRTZ WHERE GYO = 999 ORDER BY KUBN"))
+    End Sub
+
+    <Fact>
+    Public Sub SalesPriceSlipsLeaveOutRecordsThatKeepThePrice()
+        SeedBase()
+        Exec("UPDATE SNAME SET VALUE1 = 91, VALUE2 = 91 WHERE SUB = 188")
+        ' 4902 と格上 4903 は記録の上で売価が変わらない（商品マスタの売価だけが違う）
+        Seed("SYOHN", SYOHN_COLUMNS, "1,101,4901,1000,1000,700,700,11,,0,0,1", "1,101,4902,1100,1100,700,700,11,,0,0,1", "1,101,4903,900,900,700,700,11,,0,0,1")
+        Seed("KAKUDOUP", KAKUDOUP_COLUMNS, $"1,{TODAY},0,101,1,1,1,4901,1000,900,1000,900,700,700,700,700,",
+             $"1,{TODAY},0,101,2,1,1,4902,1000,1000,1000,1000,700,600,700,600,", $"1,{TODAY},0,101,3,1,5,4903,1000,1000,1000,1000,700,800,700,800,")
+        Run("ApplyTests.F12ThenF1")
+        Assert.Equal("4901", Joined("SELECT JAN FROM SIRTZ WHERE KUBN = 4 AND GYO <> 999 ORDER BY JAN"))
     End Sub
 
     Public Shared Sub OtherDateF12()
