@@ -522,6 +522,7 @@ Partial Public Class mFrmMT0554
                 Case Is = 17 '/* 設定 */
                     frmHACYU_設定 = New FrmHACYU_設定
                     frmHACYU_設定.ShowDialog()
+                    frmHACYU_設定.Dispose()
                     frmHACYU_設定 = Nothing
                     .CntFP.cntsubFP_Disp(1)
                 Case Is = 1 ' 終　了
