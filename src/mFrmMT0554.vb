@@ -317,7 +317,7 @@ Partial Public Class mFrmMT0554
         gstrIni端末名称 = gobjCommDB.Xml初期設定.Xml端末名称
         glngIni担当者 = gobjCommDB.Xml初期設定.Xml担当者
 
-        gintInt複数起動 = gobjCommDB.Xml初期設定.Xml複数起動
+        gintIni複数起動 = gobjCommDB.Xml初期設定.Xml複数起動
         gstrIniオラクル = gobjCommDB.Xml初期設定.Xmlオラクル
         gstrIniCSV_READ_PATH = gobjCommDB.Xml初期設定.XmlCSV_READ_PATH
         gstrIniCSV_READ_PATHLast = gobjCommDB.Xml初期設定.XmlCSV_READ_PATHLast
@@ -441,15 +441,11 @@ Partial Public Class mFrmMT0554
             AddHandler .Frmプリント範囲_Chk2chg, AddressOf gFrmプリント範囲_Chk2Chg
 
             .mstr画面定義_File = mstr画面定義_File
-            ' Assigning the array replaces the one just ReDim'd, so the dialog and this form end
-            ' up sharing the same arrays. Changes made in the dialog are visible here.
-            ReDim .gudtCommandData(gudtCommandData.Length)
+            ' The dialog and this form share the same arrays, so changes made in the dialog are
+            ' visible here.
             .gudtCommandData = gudtCommandData
-            ReDim .gudtチェックボックス項目Data(gudtチェックボックス項目Data.Length)
             .gudtチェックボックス項目Data = gudtチェックボックス項目Data
-            ReDim .gudtラジオボックス項目Data(gudtラジオボックス項目Data.Length)
             .gudtラジオボックス項目Data = gudtラジオボックス項目Data
-            ReDim .gudt項目Data(gudt項目Data.Length)
             .gudt項目Data = gudt項目Data
 
             ' gudt項目Data must hold at least one entry by now. Entry 0 carries the header title.

@@ -16,8 +16,6 @@ Partial Public Class mFrmMT0554
         Dim decDkinS_N As Decimal
 
         Dim strUPD As String
-        Dim objSyohnPRBK As New clsSYOHNPR.mclsSYOHNPR
-        Dim blnRtn As Boolean
 
         ' The result starts True and any failed step sets it False. Exceptions are not caught, so
         ' a DBNull or non-numeric value in these columns throws out of the function.
@@ -72,9 +70,7 @@ Partial Public Class mFrmMT0554
 
                 If .Fnc送信商品ファイル処理(1) = True Then
 
-                    Dim objSYOHNPR As clsSYOHNPR.mclsSYOHNPR
-                    objSYOHNPR = gobjSyohnPR
-                    With objSYOHNPR
+                    With gobjSyohnPR
                         .mintKAISYA = gintIni会社
                         .mintTENPO = intTenpo
                         .mlngCD = lngJan
@@ -89,8 +85,7 @@ Partial Public Class mFrmMT0554
                         ' The SQL is built into an emptied string.
                         strUPD = ""
                         gobjSyohnPR.subSYOHN_To_SYOHNPR_SQL(strUPD)
-                        blnRtn = objSYOHNPR.FncSQL_write_Exec_No(strUPD)
-                        If blnRtn = True Then
+                        If .FncSQL_write_Exec_No(strUPD) = True Then
                         Else
                             FncUpDate_syohn = False
                         End If

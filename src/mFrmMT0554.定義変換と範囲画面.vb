@@ -19,14 +19,10 @@ Partial Public Class mFrmMT0554
 #Region "ラジオボックス定義変換処理(1)"
 
     ''' <summary>
-    ''' Copies one radio-box definition record into slot intI. Field 0 is not read; fields 1 to 38
+    ''' Copies one radio-box definition record into slot intCnt. Field 0 is not read; fields 1 to 38
     ''' must all be present, and CInt or CBool throws on a field that does not convert.
     ''' </summary>
-    Private Sub subラジオボックス定義変換処理(ByVal strData() As String, ByVal intI As Integer)
-
-        Dim intCnt As Integer
-
-        intCnt = intI
+    Private Sub subラジオボックス定義変換処理(ByVal strData() As String, ByVal intCnt As Integer)
 
         gudtラジオボックス項目Data(intCnt).mintFlag = CInt(strData(1))
         gudtラジオボックス項目Data(intCnt).mstrGbxNm = strData(2)
@@ -36,19 +32,19 @@ Partial Public Class mFrmMT0554
         gudtラジオボックス項目Data(intCnt).mintSizeHeight = CInt(strData(6))
         ' Eight option entries follow, each as flag, X, Y and trimmed caption, so caption n sits
         ' at index 4n+6; caption 3 is at 18.
-        gudtラジオボックス項目Data(intCnt).mblnchkNm1Flag = CBool((strData(7)))
+        gudtラジオボックス項目Data(intCnt).mblnchkNm1Flag = CBool(strData(7))
         gudtラジオボックス項目Data(intCnt).mintchkNm1_X = CInt(strData(8))
         gudtラジオボックス項目Data(intCnt).mintchkNm1_Y = CInt(strData(9))
         gudtラジオボックス項目Data(intCnt).mstrchkNm1 = strData(10).Trim
-        gudtラジオボックス項目Data(intCnt).mblnchkNm2Flag = CBool((strData(11)))
+        gudtラジオボックス項目Data(intCnt).mblnchkNm2Flag = CBool(strData(11))
         gudtラジオボックス項目Data(intCnt).mintchkNm2_X = CInt(strData(12))
         gudtラジオボックス項目Data(intCnt).mintchkNm2_Y = CInt(strData(13))
         gudtラジオボックス項目Data(intCnt).mstrchkNm2 = strData(14).Trim
-        gudtラジオボックス項目Data(intCnt).mblnchkNm3Flag = CBool((strData(15)))
+        gudtラジオボックス項目Data(intCnt).mblnchkNm3Flag = CBool(strData(15))
         gudtラジオボックス項目Data(intCnt).mintchkNm3_X = CInt(strData(16))
         gudtラジオボックス項目Data(intCnt).mintchkNm3_Y = CInt(strData(17))
         gudtラジオボックス項目Data(intCnt).mstrchkNm3 = strData(18).Trim
-        gudtラジオボックス項目Data(intCnt).mblnchkNm4Flag = CBool((strData(19)))
+        gudtラジオボックス項目Data(intCnt).mblnchkNm4Flag = CBool(strData(19))
         gudtラジオボックス項目Data(intCnt).mintchkNm4_X = CInt(strData(20))
         gudtラジオボックス項目Data(intCnt).mintchkNm4_Y = CInt(strData(21))
         gudtラジオボックス項目Data(intCnt).mstrchkNm4 = strData(22).Trim
@@ -56,15 +52,15 @@ Partial Public Class mFrmMT0554
         gudtラジオボックス項目Data(intCnt).mintchkNm5_X = CInt(strData(24))
         gudtラジオボックス項目Data(intCnt).mintchkNm5_Y = CInt(strData(25))
         gudtラジオボックス項目Data(intCnt).mstrchkNm5 = strData(26).Trim
-        gudtラジオボックス項目Data(intCnt).mblnchkNm6Flag = CBool((strData(27)))
+        gudtラジオボックス項目Data(intCnt).mblnchkNm6Flag = CBool(strData(27))
         gudtラジオボックス項目Data(intCnt).mintchkNm6_X = CInt(strData(28))
         gudtラジオボックス項目Data(intCnt).mintchkNm6_Y = CInt(strData(29))
         gudtラジオボックス項目Data(intCnt).mstrchkNm6 = strData(30).Trim
-        gudtラジオボックス項目Data(intCnt).mblnchkNm7Flag = CBool((strData(31)))
+        gudtラジオボックス項目Data(intCnt).mblnchkNm7Flag = CBool(strData(31))
         gudtラジオボックス項目Data(intCnt).mintchkNm7_X = CInt(strData(32))
         gudtラジオボックス項目Data(intCnt).mintchkNm7_Y = CInt(strData(33))
         gudtラジオボックス項目Data(intCnt).mstrchkNm7 = strData(34).Trim
-        gudtラジオボックス項目Data(intCnt).mblnchkNm8Flag = CBool((strData(35)))
+        gudtラジオボックス項目Data(intCnt).mblnchkNm8Flag = CBool(strData(35))
         gudtラジオボックス項目Data(intCnt).mintchkNm8_X = CInt(strData(36))
         gudtラジオボックス項目Data(intCnt).mintchkNm8_Y = CInt(strData(37))
         gudtラジオボックス項目Data(intCnt).mstrchkNm8 = strData(38).Trim
@@ -75,14 +71,10 @@ Partial Public Class mFrmMT0554
 #Region "各項目定義変換処理(2)"
 
     ''' <summary>
-    ''' Copies one item definition record into slot intI; field 0 is not read and fields 1 to 18 are
+    ''' Copies one item definition record into slot intCnt; field 0 is not read and fields 1 to 18 are
     ''' expected.
     ''' </summary>
-    Private Sub sub各項目定義変換処理(ByVal strData() As String, ByVal intI As Integer)
-
-        Dim intCnt As Integer
-
-        intCnt = intI
+    Private Sub sub各項目定義変換処理(ByVal strData() As String, ByVal intCnt As Integer)
 
         gudt項目Data(intCnt).mstrName = strData(1)
         gudt項目Data(intCnt).mintFlag = CInt(strData(2))
@@ -103,9 +95,9 @@ Partial Public Class mFrmMT0554
         End If
 
         '/* 範囲 */
-        If intI = 16 Then
-            gudt項目Data(intCnt).mstrInitFrom = CStr(strData(13))
-            gudt項目Data(intCnt).mstrInitTo = CStr(strData(14)).Trim
+        If intCnt = 16 Then
+            gudt項目Data(intCnt).mstrInitFrom = strData(13)
+            gudt項目Data(intCnt).mstrInitTo = strData(14).Trim
         Else
             gudt項目Data(intCnt).mlngInitFrom = CLng(strData(13))
             gudt項目Data(intCnt).mlngInitTo = CLng(strData(14))
@@ -165,13 +157,9 @@ Partial Public Class mFrmMT0554
 #Region "帳票ヘッダー項目定義変換処理(99)"
 
     ''' <summary>
-    ''' Copies 30 header captions, fields 1 to 30, into slot intI; field 0 is not read.
+    ''' Copies 30 header captions, fields 1 to 30, into slot intCnt; field 0 is not read.
     ''' </summary>
-    Private Sub sub帳票ヘッダー項目定義変換処理(ByVal strData() As String, ByVal intI As Integer)
-
-        Dim intCnt As Integer
-
-        intCnt = intI
+    Private Sub sub帳票ヘッダー項目定義変換処理(ByVal strData() As String, ByVal intCnt As Integer)
 
         gudt帳票ヘッダー項目Data(intCnt).mstrHeaderNm1 = strData(1)
         gudt帳票ヘッダー項目Data(intCnt).mstrHeaderNm2 = strData(2)
@@ -505,7 +493,6 @@ Partial Public Class mFrmMT0554
     ' コマンドの選択(CommandButtonからのOutメッセージ)
     Public Sub gFrmプリント範囲_Out(ByVal Index As Integer)
 
-        Dim lngGens As Integer = 0
         Dim frmHACYU_設定 As FrmHACYU_設定
 
         ' Held True while a command is handled; it is cleared again after the Select for every

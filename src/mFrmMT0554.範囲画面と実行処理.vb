@@ -297,7 +297,6 @@ Partial Public Class mFrmMT0554
         blnRet = True
 
         With gFrmプリント範囲
-            strビジネスロジック領域 = ""
 
             '-- 適用日付
             strビジネスロジック領域 = .txt日付From.Text
@@ -336,7 +335,6 @@ Partial Public Class mFrmMT0554
         Dim strビジネスロジック領域 As String
         '
         With gFrmプリント範囲
-            strビジネスロジック領域 = ""
             strビジネスロジック領域 = .txt日付From.Text
             strビジネスロジック領域 = Replace(strビジネスロジック領域, "/", "")
             mintdate = CInt(strビジネスロジック領域)
@@ -384,7 +382,6 @@ Partial Public Class mFrmMT0554
         Dim strビジネスロジック領域 As String
         '
         With gFrmプリント範囲
-            strビジネスロジック領域 = ""
             strビジネスロジック領域 = .txt日付From.Text
             strビジネスロジック領域 = Replace(strビジネスロジック領域, "/", "")
             mintdate = CInt(strビジネスロジック領域)

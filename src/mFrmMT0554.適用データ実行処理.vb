@@ -199,7 +199,6 @@ Partial Public Class mFrmMT0554
         flgOK = True
         Dim intOLD_DENP As Integer
         Dim intOLD_DENP_PR As Integer
-        Dim intCount As Integer
         Dim lngCount As Integer
         Dim lngmax As Integer
         Dim intOLD_TENPO As Integer
@@ -207,7 +206,6 @@ Partial Public Class mFrmMT0554
         Dim intGYO As Integer
         Dim dataMyDirow As DataRow
         lngmax = gdtbMain.Rows.Count
-        intCount = 0
         With gFrmプリント範囲
             .CntFP.mcntFPintPbar(0) = lngmax
             .CntFP.mcntFPintPbar(1) = 0
@@ -286,7 +284,6 @@ Partial Public Class mFrmMT0554
         flgOK = True
         Dim intOLD_DENP As Integer
         Dim intOLD_DENP_PR As Integer
-        Dim intCount As Integer
         Dim lngCount As Integer
         Dim lngmax As Integer
         Dim intOLD_TENPO As Integer
@@ -294,7 +291,6 @@ Partial Public Class mFrmMT0554
         Dim intGYO As Integer
         Dim dataMyDirow As DataRow
         lngmax = gdtbMain.Rows.Count
-        intCount = 0
         With gFrmプリント範囲
             If gintKAKU_U_UpFlag > 0 And gintKAKU_U_UpFlag < 90 Or _
        gintKAKU_D_UpFlag > 0 And gintKAKU_D_UpFlag < 90 Then
@@ -408,7 +404,6 @@ Partial Public Class mFrmMT0554
         flgOK = True
         Dim intOLD_DENP As Integer
         Dim intOLD_DENP_PR As Integer
-        Dim intCount As Integer
         Dim lngCount As Integer
         Dim lngmax As Integer
         Dim intOLD_TENPO As Integer
@@ -424,7 +419,6 @@ Partial Public Class mFrmMT0554
             .CntFP.Refresh()
 
             lngmax = gdtbMain.Rows.Count
-            intCount = 0
             ' Purchase numbering runs only for a flag of exactly 91. Values 1 to 89 are handled by
             ' the transfer numbering instead.
             If gintKAKU_D_DnFlag = 91 Then
@@ -545,7 +539,6 @@ Partial Public Class mFrmMT0554
         flgOK = True
         Dim intOLD_DENP As Integer
         Dim intOLD_DENP_PR As Integer
-        Dim intCount As Integer
         Dim lngCount As Integer
         Dim lngmax As Integer
         Dim intOLD_TENPO As Integer
@@ -560,7 +553,6 @@ Partial Public Class mFrmMT0554
             .CntFP.cntsubFP_Disp(6)
             .CntFP.Refresh()
             lngmax = gdtbMain.Rows.Count
-            intCount = 0
             ''---格上変更前---
             If gintKAKU_D_UpFlag = 91 Then
                 ' ------------------------------------------------------------------------------------------------------
