@@ -53,34 +53,13 @@ Partial Public Class mFrmMT0554
                     .intCYOUAI = Row("CYOUAI")
                 End With
 
-                With .mudtKey
-                    .intKAISYA = gintIni会社
-                    .intS_DATE = mintdate
-                    .intTENPO = Row("TENPO")
-                    .intKUBN = intkubn
-
-                    .intSIIRE = Row("SIIRE")
-                    .intDDATE = mintdate
-                    .intCYOUAI = Row("CYOUAI")
-                End With
-
                 Select Case intkubn
                     Case 3  '納品
                         With .mudtKey
                             .intSEQ = Row("SIRD_DENP")
                             .intDENP = Row("SIRD_DENP")
                         End With
-
-                        With .mudtKey
-                            .intSEQ = Row("SIRD_DENP")
-                            .intDENP = Row("SIRD_DENP")
-                        End With
                     Case 4  '返品
-                        With .mudtKey
-                            .intSEQ = Row("SIRU_DENP")
-                            .intDENP = Row("SIRU_DENP")
-                        End With
-
                         With .mudtKey
                             .intSEQ = Row("SIRU_DENP")
                             .intDENP = Row("SIRU_DENP")
