@@ -357,7 +357,7 @@ Partial Public Class mFrmMT0554
 
         FncKakuDoUp_Furikae_Out = True
 
-        Dim intKUBOld, intKUBNew, i As Integer
+        Dim intDENPOld, intDENPNew, i As Integer
 
         ' The count is taken before the re-sort. The copy holds every row, so the count still
         ' matches.
@@ -405,7 +405,7 @@ Partial Public Class mFrmMT0554
         '振替番号取得
         If gintKAKU_U_DnFlag > 0 And gintKAKU_U_DnFlag < 90 _
                 Or gintKAKU_D_DnFlag > 0 And gintKAKU_D_DnFlag < 90 Then
-            intKUBOld = 0
+            intDENPOld = 0
             For i = 0 To lngCntMax - 1
 
                 '~~~ progres_bar is running
@@ -421,12 +421,12 @@ Partial Public Class mFrmMT0554
                 If CInt(drwDisp("KUBN")) = 1 _
                     And CInt(drwDisp("IDO_DENP")) > 0 Then
 
-                    intKUBNew = drwDisp("IDO_DENP")
+                    intDENPNew = drwDisp("IDO_DENP")
 
                     ' A new slip number first writes the slip gathered so far. The first slip has
-                    ' nothing to write, so intKUBOld = 0 skips it. A failed write stops the loop.
-                    If intKUBNew <> intKUBOld Then
-                        If intKUBOld = 0 Then
+                    ' nothing to write, so intDENPOld = 0 skips it. A failed write stops the loop.
+                    If intDENPNew <> intDENPOld Then
+                        If intDENPOld = 0 Then
                         ElseIf FncIDOTZ_Instrt_Go() = True Then
                         Else
                             FncKakuDoUp_Furikae_Out = False
@@ -434,14 +434,14 @@ Partial Public Class mFrmMT0554
                         End If
                     End If
                     Call SubIdoT_Date_Set(drwDisp, 11)
-                    intKUBOld = intKUBNew
+                    intDENPOld = intDENPNew
 
                 End If
 
             Next
 
             '最終データ書き込み処理
-            If intKUBOld > 0 Then
+            If intDENPOld > 0 Then
 
                 If FncIDOTZ_Instrt_Go() = True Then
                 Else
@@ -459,7 +459,7 @@ Partial Public Class mFrmMT0554
             '移動ありの場合に、処理
             If FncKakuDoUp_Furikae_Out = True Then
 
-                intKUBOld = 0
+                intDENPOld = 0
                 For i = 0 To lngCntMax - 1
 
                     '~~~ progres_bar is running
@@ -475,10 +475,10 @@ Partial Public Class mFrmMT0554
                     If CInt(drwDisp("KUBN")) = 5 _
                         And CInt(drwDisp("IDO_DENP")) > 0 Then
 
-                        intKUBNew = drwDisp("IDO_DENP")
+                        intDENPNew = drwDisp("IDO_DENP")
 
-                        If intKUBNew <> intKUBOld Then
-                            If intKUBOld = 0 Then
+                        If intDENPNew <> intDENPOld Then
+                            If intDENPOld = 0 Then
                             ElseIf FncIDOTZ_Instrt_Go() = True Then
                             Else
                                 FncKakuDoUp_Furikae_Out = False
@@ -486,14 +486,14 @@ Partial Public Class mFrmMT0554
                             End If
                         End If
                         Call SubIdoT_Date_Set(drwDisp, 12)
-                        intKUBOld = intKUBNew
+                        intDENPOld = intDENPNew
 
                     End If
 
                 Next
 
                 '最終データ書き込み処理
-                If intKUBOld > 0 Then
+                If intDENPOld > 0 Then
 
                     If FncIDOTZ_Instrt_Go() = True Then
                     Else

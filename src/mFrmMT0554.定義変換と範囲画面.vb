@@ -502,7 +502,7 @@ Partial Public Class mFrmMT0554
         With gFrmプリント範囲
             ' Every command starts with the progress bar at zero and the message line empty.
             .CntFP.mcntFPintPbar(1) = 0
-            .CntFP.cntsubFP_Disp(6) '//进度条
+            .CntFP.cntsubFP_Disp(6) 'プログレスバー初期化
             .CntFP.mcntFPstrMsg = "" 'メッセージ消去
             .CntFP.cntsubFP_Disp(5)
             Select Case Index

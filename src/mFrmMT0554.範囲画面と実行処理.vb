@@ -26,7 +26,7 @@ Partial Public Class mFrmMT0554
                 Case 27
                     ' CInt throws on a blank or non-numeric report code. Codes not listed here
                     ' leave the store fields and visibility as they were. The fixed ranges must
-                    ' match the code bands tested in SubgdtnMain_In_syori.
+                    ' match the code bands tested in SubgdtbMain_In_syori.
                     Select Case CInt(.txtレポートFrom.Text)
                         Case 0  '売上日報（帳票中止）
                             .txt店舗From.Text = "0"
@@ -448,7 +448,7 @@ Partial Public Class mFrmMT0554
         Dim dtwMaxRow As Integer
         Dim w As Integer
         Dim drowWork As DataRow
-        Dim strSosrtKey As String
+        Dim strSortKey As String
         Dim dtbSort As DataTable
         Dim dtvMeisaiSort As DataView
         Dim drwvMeisaiSort As DataRowView
@@ -506,7 +506,7 @@ Partial Public Class mFrmMT0554
                 ' Records whose new selling price is zero or negative are skipped and produce no
                 ' work row.
                 If Item.decUkin_N > 0 Then
-                    Call SubgdtnMain_In_syori()
+                    Call SubgdtbMain_In_syori()
                 End If
             Next w
 
@@ -517,11 +517,11 @@ Partial Public Class mFrmMT0554
             ' The DataView sort only orders the view. Rows are copied into a clone to make the
             ' stored order TENPO, KUBN. The clone keeps the schema and primary key, so later Find
             ' calls still work.
-            strSosrtKey = "TENPO , KUBN "
+            strSortKey = "TENPO , KUBN "
             dtvMeisaiSort = gdtbMain.DefaultView
             dtbSort = gdtbMain.Clone
             '
-            dtvMeisaiSort.Sort = strSosrtKey
+            dtvMeisaiSort.Sort = strSortKey
             '
             For Each drwvMeisaiSort In dtvMeisaiSort
                 dtbSort.ImportRow(drwvMeisaiSort.Row)
@@ -543,7 +543,7 @@ Partial Public Class mFrmMT0554
         Fnc適用データ処理 = blnRet
     End Function
 
-    Private Sub SubgdtnMain_In_syori()
+    Private Sub SubgdtbMain_In_syori()
         'clsSyohn.mclsSyohn
         Dim dtwMaxRow As Integer
         Dim R As Integer
@@ -736,10 +736,10 @@ Partial Public Class mFrmMT0554
         Dim blnRet As Boolean = True
         Dim dtbSort As DataTable
         Dim dtvMeisaiSort As DataView
-        Dim strSosrtKey As String
+        Dim strSortKey As String
         Dim drwvMeisaiSort As DataRowView
         '
-        strSosrtKey = " DENP , GYO "
+        strSortKey = " DENP , GYO "
 
         ' Clearing first keeps rows from a previous date or group from mixing into this run.
         gdtbKakuDoUp.Clear()
@@ -756,7 +756,7 @@ Partial Public Class mFrmMT0554
                 dtvMeisaiSort = gdtbKakuDoUp.DefaultView
                 dtbSort = gdtbKakuDoUp.Clone
                 '
-                dtvMeisaiSort.Sort = strSosrtKey
+                dtvMeisaiSort.Sort = strSortKey
                 '
                 For Each drwvMeisaiSort In dtvMeisaiSort
                     dtbSort.ImportRow(drwvMeisaiSort.Row)
@@ -786,7 +786,7 @@ Partial Public Class mFrmMT0554
             .mudtKEY.mintKAISYA = gintIni会社
             .mudtKEY.mintSDATE = mintdate
             ' The report code doubles as the store group key for the read. Its values 0 to 4
-            ' select the expansion in SubgdtnMain_In_syori.
+            ' select the expansion in SubgdtbMain_In_syori.
             .mudtKEY.mintGRUP = CInt(gFrmプリント範囲.txtレポートFrom.Text)
             .mudtKEY.intTenpoFrom = CInt(gFrmプリント範囲.txt店舗From.Text)
             .mudtKEY.intTenpoTo = CInt(gFrmプリント範囲.txt店舗To.Text)
