@@ -64,10 +64,10 @@ Public Class FrmHACYU_設定
     '------------------------------------------------------------------------------------------------------------------------------
     Private Sub FrmMT0554_設定_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
 
-        ' Keys.F1 to Keys.F12 are 112 to 123, so subtracting 111 gives 1 to 12, matching F終了, F中止
-        ' and F実行. KeyPreview lets the form receive these keys before any control does.
-        If e.KeyCode >= 112 And e.KeyCode <= 123 Then
-            Call Me.CntFP.cntFkey_Down_Chk(e.KeyCode - 111)
+        ' F1 to F12 become 1 to 12, matching F終了, F中止 and F実行. KeyPreview lets the form
+        ' receive these keys before any control does.
+        If e.KeyCode >= Keys.F1 And e.KeyCode <= Keys.F12 Then
+            Call Me.CntFP.cntFkey_Down_Chk(e.KeyCode - Keys.F1 + 1)
         End If
     End Sub
 
