@@ -204,7 +204,7 @@ Partial Public Class mFrmMT0554
         Dim intOLD_TENPO As Integer
         Dim intTENPO As Integer
         Dim intGYO As Integer
-        Dim dataMyDirow As DataRow
+        Dim drwRow As DataRow
         lngmax = gdtbMain.Rows.Count
         With gFrmプリント範囲
             .CntFP.mcntFPintPbar(0) = lngmax
@@ -233,17 +233,17 @@ Partial Public Class mFrmMT0554
                         .CntFP.cntsubFP_Disp(6)
                         .CntFP.Refresh()
                     End If
-                    dataMyDirow = gdtbMain.Rows(lngCount)
-                    If CInt(dataMyDirow("KUBN")) = 1 And CInt(dataMyDirow("TAISYO")) = 0 And CDec(dataMyDirow("ZKOSU")) > 0 Then
+                    drwRow = gdtbMain.Rows(lngCount)
+                    If CInt(drwRow("KUBN")) = 1 And CInt(drwRow("TAISYO")) = 0 And CDec(drwRow("ZKOSU")) > 0 Then
 
                         ' Rows whose UKIN and DKIN are both unchanged get no transfer line and do
                         ' not count toward the 100-line limit.
-                        If CDec(dataMyDirow("UKIN_O")) = CDec(dataMyDirow("UKIN_N")) And _
-                        CDec(dataMyDirow("DKIN_O")) = CDec(dataMyDirow("DKIN_N")) Then
+                        If CDec(drwRow("UKIN_O")) = CDec(drwRow("UKIN_N")) And _
+                        CDec(drwRow("DKIN_O")) = CDec(drwRow("DKIN_N")) Then
                             Continue For
                         End If
 
-                        intTENPO = dataMyDirow("TENPO")
+                        intTENPO = drwRow("TENPO")
                         ' A new transfer slip starts when the store changes or the current slip
                         ' already holds 100 lines. For example, 250 qualifying rows of one store
                         ' give slips of 100, 100 and 50 lines, each numbered from 1. This works
@@ -262,9 +262,9 @@ Partial Public Class mFrmMT0554
                         End If
 
                         intGYO = intGYO + 1
-                        dataMyDirow("IDO_DENP") = intOLD_DENP
-                        dataMyDirow("IDO_DENP_PR") = intOLD_DENP_PR
-                        dataMyDirow("IDO_GYO") = intGYO
+                        drwRow("IDO_DENP") = intOLD_DENP
+                        drwRow("IDO_DENP_PR") = intOLD_DENP_PR
+                        drwRow("IDO_GYO") = intGYO
                         intOLD_TENPO = intTENPO
                     End If
                 Next
@@ -289,7 +289,7 @@ Partial Public Class mFrmMT0554
         Dim intOLD_TENPO As Integer
         Dim intTENPO As Integer
         Dim intGYO As Integer
-        Dim dataMyDirow As DataRow
+        Dim drwRow As DataRow
         lngmax = gdtbMain.Rows.Count
         With gFrmプリント範囲
             If gintKAKU_U_UpFlag > 0 And gintKAKU_U_UpFlag < 90 Or _
@@ -311,15 +311,15 @@ Partial Public Class mFrmMT0554
                         .CntFP.cntsubFP_Disp(6)
                         .CntFP.Refresh()
                     End If
-                    dataMyDirow = gdtbMain.Rows(lngCount)
-                    If CInt(dataMyDirow("KUBN")) = 5 And CInt(dataMyDirow("TAISYO")) = 0 And CDec(dataMyDirow("ZKOSU")) > 0 Then
+                    drwRow = gdtbMain.Rows(lngCount)
+                    If CInt(drwRow("KUBN")) = 5 And CInt(drwRow("TAISYO")) = 0 And CDec(drwRow("ZKOSU")) > 0 Then
 
-                        If CDec(dataMyDirow("UKIN_O")) = CDec(dataMyDirow("UKIN_N")) And _
-                        CDec(dataMyDirow("DKIN_O")) = CDec(dataMyDirow("DKIN_N")) Then
+                        If CDec(drwRow("UKIN_O")) = CDec(drwRow("UKIN_N")) And _
+                        CDec(drwRow("DKIN_O")) = CDec(drwRow("DKIN_N")) Then
                             Continue For
                         End If
 
-                        intTENPO = dataMyDirow("TENPO")
+                        intTENPO = drwRow("TENPO")
                         If intTENPO <> intOLD_TENPO Or intGYO > 99 Then
                             gobjCommDB.pfcGetIdotzSEQ_999()
                             intOLD_DENP = gobjCommDB.mintIdotzSEQ_999
@@ -333,9 +333,9 @@ Partial Public Class mFrmMT0554
                         End If
 
                         intGYO = intGYO + 1
-                        dataMyDirow("IDO_DENP") = intOLD_DENP
-                        dataMyDirow("IDO_DENP_PR") = intOLD_DENP_PR
-                        dataMyDirow("IDO_GYO") = intGYO
+                        drwRow("IDO_DENP") = intOLD_DENP
+                        drwRow("IDO_DENP_PR") = intOLD_DENP_PR
+                        drwRow("IDO_GYO") = intGYO
                         intOLD_TENPO = intTENPO
                     End If
                 Next
@@ -411,7 +411,7 @@ Partial Public Class mFrmMT0554
         Dim intTENPO As Integer
         Dim intSIIRE As Integer
         Dim intGYO As Integer
-        Dim dataMyDirow As DataRow
+        Dim drwRow As DataRow
         With gFrmプリント範囲
             .CntFP.mcntFPintPbar(0) = gdtbMain.Rows.Count
             .CntFP.mcntFPintPbar(1) = 0
@@ -436,18 +436,18 @@ Partial Public Class mFrmMT0554
                         .CntFP.cntsubFP_Disp(6)
                         .CntFP.Refresh()
                     End If
-                    dataMyDirow = gdtbMain.Rows(lngCount)
-                    If CInt(dataMyDirow("KUBN")) = 1 And CInt(dataMyDirow("TAISYO")) = 0 And CDec(dataMyDirow("ZKOSU")) > 0 Then
+                    drwRow = gdtbMain.Rows(lngCount)
+                    If CInt(drwRow("KUBN")) = 1 And CInt(drwRow("TAISYO")) = 0 And CDec(drwRow("ZKOSU")) > 0 Then
 
                         ' This pass looks only at DKIN changes and fills the SIRD columns. The U
                         ' pass below checks UKIN and fills SIRU, so one row can get both a SIRD
                         ' and a SIRU slip.
-                        If CDec(dataMyDirow("DKIN_O")) = CDec(dataMyDirow("DKIN_N")) Then
+                        If CDec(drwRow("DKIN_O")) = CDec(drwRow("DKIN_N")) Then
                             Continue For
                         End If
 
-                        intTENPO = dataMyDirow("TENPO")
-                        intSIIRE = dataMyDirow("SIIRE")
+                        intTENPO = drwRow("TENPO")
+                        intSIIRE = drwRow("SIIRE")
 
                         ' A new purchase slip starts when the store or the supplier changes, or
                         ' after 100 lines.
@@ -465,9 +465,9 @@ Partial Public Class mFrmMT0554
                             intGYO = 0
                         End If
                         intGYO = intGYO + 1
-                        dataMyDirow("SIRD_DENP") = intOLD_DENP
-                        dataMyDirow("SIRD_DENP_PR") = intOLD_DENP_PR
-                        dataMyDirow("SIRD_GYO") = intGYO
+                        drwRow("SIRD_DENP") = intOLD_DENP
+                        drwRow("SIRD_DENP_PR") = intOLD_DENP_PR
+                        drwRow("SIRD_GYO") = intGYO
                         intOLD_TENPO = intTENPO
                         intOLD_SIIRE = intSIIRE
                     End If
@@ -491,15 +491,15 @@ Partial Public Class mFrmMT0554
                         .CntFP.cntsubFP_Disp(6)
                         .CntFP.Refresh()
                     End If
-                    dataMyDirow = gdtbMain.Rows(lngCount)
-                    If CInt(dataMyDirow("KUBN")) = 1 And CInt(dataMyDirow("TAISYO")) = 0 And CDec(dataMyDirow("ZKOSU")) > 0 Then
+                    drwRow = gdtbMain.Rows(lngCount)
+                    If CInt(drwRow("KUBN")) = 1 And CInt(drwRow("TAISYO")) = 0 And CDec(drwRow("ZKOSU")) > 0 Then
 
-                        If CDec(dataMyDirow("UKIN_O")) = CDec(dataMyDirow("UKIN_N")) Then
+                        If CDec(drwRow("UKIN_O")) = CDec(drwRow("UKIN_N")) Then
                             Continue For
                         End If
 
-                        intTENPO = dataMyDirow("TENPO")
-                        intSIIRE = dataMyDirow("SIIRE")
+                        intTENPO = drwRow("TENPO")
+                        intSIIRE = drwRow("SIIRE")
 
                         If intTENPO <> intOLD_TENPO Or _
                         intSIIRE <> intOLD_SIIRE Or intGYO > 99 Then
@@ -515,9 +515,9 @@ Partial Public Class mFrmMT0554
                             intGYO = 0
                         End If
                         intGYO = intGYO + 1
-                        dataMyDirow("SIRU_DENP") = intOLD_DENP
-                        dataMyDirow("SIRU_DENP_PR") = intOLD_DENP_PR
-                        dataMyDirow("SIRU_GYO") = intGYO
+                        drwRow("SIRU_DENP") = intOLD_DENP
+                        drwRow("SIRU_DENP_PR") = intOLD_DENP_PR
+                        drwRow("SIRU_GYO") = intGYO
                         intOLD_TENPO = intTENPO
                         intOLD_SIIRE = intSIIRE
                     End If
@@ -546,7 +546,7 @@ Partial Public Class mFrmMT0554
         Dim intTENPO As Integer
         Dim intSIIRE As Integer
         Dim intGYO As Integer
-        Dim dataMyDirow As DataRow
+        Dim drwRow As DataRow
         With gFrmプリント範囲
             .CntFP.mcntFPintPbar(0) = gdtbMain.Rows.Count
             .CntFP.mcntFPintPbar(1) = 0
@@ -568,15 +568,15 @@ Partial Public Class mFrmMT0554
                         .CntFP.cntsubFP_Disp(6)
                         .CntFP.Refresh()
                     End If
-                    dataMyDirow = gdtbMain.Rows(lngCount)
-                    If CInt(dataMyDirow("KUBN")) = 5 And CInt(dataMyDirow("TAISYO")) = 0 And CDec(dataMyDirow("ZKOSU")) > 0 Then
+                    drwRow = gdtbMain.Rows(lngCount)
+                    If CInt(drwRow("KUBN")) = 5 And CInt(drwRow("TAISYO")) = 0 And CDec(drwRow("ZKOSU")) > 0 Then
 
-                        If CDec(dataMyDirow("DKIN_O")) = CDec(dataMyDirow("DKIN_N")) Then
+                        If CDec(drwRow("DKIN_O")) = CDec(drwRow("DKIN_N")) Then
                             Continue For
                         End If
 
-                        intTENPO = dataMyDirow("TENPO")
-                        intSIIRE = dataMyDirow("SIIRE")
+                        intTENPO = drwRow("TENPO")
+                        intSIIRE = drwRow("SIIRE")
 
                         If intTENPO <> intOLD_TENPO Or _
                         intSIIRE <> intOLD_SIIRE Or intGYO > 99 Then
@@ -592,9 +592,9 @@ Partial Public Class mFrmMT0554
                             intGYO = 0
                         End If
                         intGYO = intGYO + 1
-                        dataMyDirow("SIRD_DENP") = intOLD_DENP
-                        dataMyDirow("SIRD_DENP_PR") = intOLD_DENP_PR
-                        dataMyDirow("SIRD_GYO") = intGYO
+                        drwRow("SIRD_DENP") = intOLD_DENP
+                        drwRow("SIRD_DENP_PR") = intOLD_DENP_PR
+                        drwRow("SIRD_GYO") = intGYO
                         intOLD_TENPO = intTENPO
                         intOLD_SIIRE = intSIIRE
                     End If
@@ -614,15 +614,15 @@ Partial Public Class mFrmMT0554
                         .CntFP.cntsubFP_Disp(6)
                         .CntFP.Refresh()
                     End If
-                    dataMyDirow = gdtbMain.Rows(lngCount)
-                    If CInt(dataMyDirow("KUBN")) = 5 And CInt(dataMyDirow("TAISYO")) = 0 And CDec(dataMyDirow("ZKOSU")) > 0 Then
+                    drwRow = gdtbMain.Rows(lngCount)
+                    If CInt(drwRow("KUBN")) = 5 And CInt(drwRow("TAISYO")) = 0 And CDec(drwRow("ZKOSU")) > 0 Then
 
-                        If CDec(dataMyDirow("UKIN_O")) = CDec(dataMyDirow("UKIN_N")) Then
+                        If CDec(drwRow("UKIN_O")) = CDec(drwRow("UKIN_N")) Then
                             Continue For
                         End If
 
-                        intTENPO = dataMyDirow("TENPO")
-                        intSIIRE = dataMyDirow("SIIRE")
+                        intTENPO = drwRow("TENPO")
+                        intSIIRE = drwRow("SIIRE")
 
                         If intTENPO <> intOLD_TENPO Or _
                         intSIIRE <> intOLD_SIIRE Or intGYO > 99 Then
@@ -638,9 +638,9 @@ Partial Public Class mFrmMT0554
                             intGYO = 0
                         End If
                         intGYO = intGYO + 1
-                        dataMyDirow("SIRU_DENP") = intOLD_DENP
-                        dataMyDirow("SIRU_DENP_PR") = intOLD_DENP_PR
-                        dataMyDirow("SIRU_GYO") = intGYO
+                        drwRow("SIRU_DENP") = intOLD_DENP
+                        drwRow("SIRU_DENP_PR") = intOLD_DENP_PR
+                        drwRow("SIRU_GYO") = intGYO
                         intOLD_TENPO = intTENPO
                         intOLD_SIIRE = intSIIRE
                     End If
